@@ -1,4 +1,4 @@
-<%@ Page Language="VB" AutoEventWireup="false" CodeFile="ActionOnRetesting.aspx.vb" Inherits="LabResult_ActionOnRetesting" %>
+<%@ Page Language="VB" AutoEventWireup="false" CodeBehind="ActionOnRetesting.aspx.vb" Inherits="LabResult_ActionOnRetesting" %>
 
 <!DOCTYPE html PUBLIC "-//W3C//DTD XHTML 1.0 Transitional//EN" "http://www.w3.org/TR/xhtml1/DTD/xhtml1-transitional.dtd">
 <html xmlns="http://www.w3.org/1999/xhtml">
