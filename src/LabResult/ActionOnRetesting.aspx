@@ -11,6 +11,10 @@
     <link href="../jqueryui/css/cupertino/jquery-ui-1.10.0.custom.css" rel="stylesheet" type="text/css" />
     <link href="../CSS/jquery.datetimepicker.css" rel="stylesheet" type="text/css" />
     <link href="../CSS/jquery-DT-pagination.css" rel="stylesheet" type="text/css" />
+    <script src="../Scripts/lib/jquery.min.js" type="text/javascript"></script>
+    <script src="../Scripts/lib/jquery.datetimepicker.full.min.js" type="text/javascript"></script>
+    <script src="../Scripts/lib/dataTables.min.js" type="text/javascript"></script>
+    <script src="../Scripts/ActionOnRetesting.js" type="text/javascript"></script>
     <script type="text/javascript" language="javascript">
         function fncEnable() {
             document.getElementById('btnShow').disabled = false;

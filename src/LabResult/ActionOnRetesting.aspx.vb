@@ -170,6 +170,10 @@ Partial Class LabResult_ActionOnRetesting
         If Not IsFill Then Exit Sub
     End Sub
 
+    Protected Sub btnClose_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnClose.Click
+        _genFn.RunScript(Me, "window.close();", False)
+    End Sub
+
     Protected Sub btnShow_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnShow.Click
         hidPreCallStatus.Value = "N"
         Dim IsFill As Boolean = FillRepeater()
