@@ -5,11 +5,10 @@
 set -euo pipefail
 cd "$(dirname "$0")"
 service postgresql start >/dev/null
-until su postgres -c "pg_isready -q"; do sleep 1; done
-sql() { su postgres -c "psql -qtAc \"$1\"" "${@:2}"; }
+sql() { su postgres -c "psql -qtAc \"$1\""; }
 [ "$(sql "SELECT 1 FROM pg_roles WHERE rolname = 'labresult'")" = 1 ] || sql "CREATE USER labresult PASSWORD 'labresult'"
 [ "$(sql "SELECT 1 FROM pg_database WHERE datname = 'labresult'")" = 1 ] || sql "CREATE DATABASE labresult OWNER labresult"
-PGPASSWORD=labresult psql -q -h 127.0.0.1 -U labresult -d labresult -f src/App_Data/schema.sql
+PGPASSWORD=labresult PGOPTIONS=--client-min-messages=warning psql -q -h 127.0.0.1 -U labresult -d labresult -f src/App_Data/schema.sql
 dotnet build src/App.vbproj -nologo -v q
 ln -sfn ../stubs src/stubs
 trap 'kill $(jobs -p) 2>/dev/null' EXIT
