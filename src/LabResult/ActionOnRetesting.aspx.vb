@@ -80,8 +80,7 @@ Partial Class LabResult_ActionOnRetesting
             RptRetestList.DataBind()
             Return True
         Catch ex As Exception
-            Dim _genFun As New GenFunction
-            _genFun.AddToLogFile("Method : " + System.Reflection.MethodBase.GetCurrentMethod().Name + " , Exception: " + ex.Message + " Exception Path : " + HttpContext.Current.Request.RawUrl, ex, "", "")
+            _genFn.AddToLogFile("Method : " + System.Reflection.MethodBase.GetCurrentMethod().Name + " , Exception: " + ex.Message + " Exception Path : " + HttpContext.Current.Request.RawUrl, ex, "", "")
             Return False
         End Try
     End Function
@@ -160,14 +159,12 @@ Partial Class LabResult_ActionOnRetesting
     Protected Sub btnPrevious_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnPrevious.ServerClick
         ' "Y" makes later saves reload the earlier records.
         hidPreCallStatus.Value = "Y"
-        Dim IsFill As Boolean = FillRepeater(False)
-        If Not IsFill Then Exit Sub
+        FillRepeater(False)
     End Sub
 
     Protected Sub btnReset_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnReset.Click
         hidPreCallStatus.Value = "N"
-        Dim IsFill As Boolean = FillRepeater()
-        If Not IsFill Then Exit Sub
+        FillRepeater()
     End Sub
 
     Protected Sub btnClose_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnClose.Click
@@ -176,7 +173,6 @@ Partial Class LabResult_ActionOnRetesting
 
     Protected Sub btnShow_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnShow.Click
         hidPreCallStatus.Value = "N"
-        Dim IsFill As Boolean = FillRepeater()
-        If Not IsFill Then Exit Sub
+        FillRepeater()
     End Sub
 End Class
